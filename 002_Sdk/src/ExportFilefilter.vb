@@ -7,9 +7,9 @@ Public Class ExportFilefilter
     ''' </summary>
     Public Sub New(Type As Interfaces.ExportType)
         Select Case Type
-            Case Interfaces.ExportType.Txt
+            Case Interfaces.ExportType.Ascii
                 pFilter = "Text files(*.txt)|*.txt"
-            Case Interfaces.ExportType.Xls
+            Case Interfaces.ExportType.Excel
                 pFilter = "Excel files(*.xlsx)|*.xlsx"
             Case Interfaces.ExportType.Html
                 pFilter = "Html files(*.html)|*.html"

@@ -24,17 +24,17 @@ Public Class Project
         pCreated = created
         pStorage = Storage
     End Sub
-    Public Sub ModifyDescription(description As String)
+    Public Sub ModifyDescription(description As String) Implements Interfaces.IProject.ModifyDescription
         pProjectDescription = description
     End Sub
-    Public Sub PreserveToDatabase()
+    Public Sub PreserveToDatabase() Implements Interfaces.IProject.PreserveToDatabase
         ' Hands the whole project to storage; a project built with Nothing as storage throws here.
         pStorage.InsertProject(Me)
     End Sub
     ''' <summary>
     ''' Replaces any previous task; the task's own AssignedProject is not changed here.
     ''' </summary>
-    Public Sub AssignTask(task As Interfaces.ITask)
+    Public Sub AssignTask(task As Interfaces.ITask) Implements Interfaces.IProject.AssignTask
         pCurrentTask = task
     End Sub
     Public ReadOnly Property CurrentTask As Interfaces.ITask Implements Interfaces.IProject.CurrentTask
