@@ -18,6 +18,13 @@ Public Class StorageProvider
 
             pConnection.Open()
 
+            ' A new database gets the tables that the queries read.
+            Dim schema As SQLiteCommand = pConnection.CreateCommand()
+
+            schema.CommandText = "create table if not exists Projects (Created TEXT,Name TEXT,Description TEXT,Id INTEGER PRIMARY KEY); create table if not exists PredefinedTasks (Date TEXT,Username TEXT,Description TEXT,Name TEXT); create table if not exists Tasks (Date TEXT,Username TEXT,Description TEXT,Duration TEXT,ProjectID INTEGER)"
+
+            schema.ExecuteNonQuery()
+
         Catch ex As Exception
 
             ' If Open failed, the object is still constructed with a connection that is not open,
@@ -380,12 +387,11 @@ Public Class StorageProvider
 
         Dim command As SQLiteCommand = pConnection.CreateCommand()
 
+        Dim projectID As Integer = GetProjectID(ProjectName)
+
         Username = GetSafeString(Username)
         ProjectName = GetSafeString(ProjectName)
         Description = GetSafeString(Description)
-
-        ' The lookup uses the name after its apostrophes have been doubled.
-        Dim projectID As Integer = GetProjectID(ProjectName)
 
         command.CommandText = "insert into '" & GetSafeString(TimesheetName) & "' (Date,Username,Project,Duration,Description,ProjectID) values('" & GetSafeString(TaskDate) & "','" & Username & "','" & ProjectName & "','" & GetSafeString(Duration) & "','" & Description & "','" & projectID & "')"
 
