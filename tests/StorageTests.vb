@@ -71,10 +71,11 @@ Public Class StorageTests
     Public Sub ProjectsAreKeptAndDeleted()
         Dim Project As IProject = New Project("Bob's site", "Menus", Storage)
         Project.PreserveToDatabase()
+        PreservedProject("BOB'S SITE", "")
         Dim Loaded As IProject = Storage.LoadAllProjects()("Bob's site")
         Assert.Equal({"Menus", Project.Created}, {Loaded.Description, Loaded.Created})
         Storage.DeleteProject(Project)
-        Assert.Empty(Storage.LoadAllProjects())
+        Assert.Equal({"BOB'S SITE"}, Storage.LoadAllProjects().Keys)
     End Sub
 
     <Fact>
@@ -86,12 +87,13 @@ Public Class StorageTests
 
     <Fact>
     Public Sub TasksKeepTheirProjectAndDuration()
-        PreservedProject("Website", "")
+        Dim Other As ITask = PreservedProject("Website", "Fix the menu").CurrentTask
         Dim Task As ITask = PreservedProject("Bob's site", "Fix the menu").CurrentTask
         Storage.InsertTask(Task)
         Assert.Equal({Task.TaskDate & "|ann|Fix the menu|0:05:00|2"}, Rows("select Date,Username,Description,Duration,ProjectID from Tasks"))
+        Storage.InsertTask(Other)
         Storage.UpdateTaskDuration(New Sdk.Task("ann", "Fix the menu", Task.AssignedProject, Task.TaskDate, "1:30:00"))
-        Assert.Equal({"1:30:00"}, Rows("select Duration from Tasks"))
+        Assert.Equal({"1:30:00", "0:05:00"}, Rows("select Duration from Tasks"))
     End Sub
 
     <Fact>

@@ -88,9 +88,7 @@ Public Class StorageProvider
 
         Dim myCommand As SQLiteCommand = pConnection.CreateCommand()
 
-        ' LIKE treats % and _ as wildcards and ignores ASCII case, so one call can delete more
-        ' than one project.
-        myCommand.CommandText = "delete from Projects where Name like '" & GetSafeString(project.Name) & "'"
+        myCommand.CommandText = "delete from Projects where Name = '" & GetSafeString(project.Name) & "'"
 
         myCommand.ExecuteNonQuery()
 
@@ -109,7 +107,7 @@ Public Class StorageProvider
 
         ' A row is removed only when all four fields match. Duplicate rows that match are all
         ' removed together.
-        myCommand.CommandText = "delete from '" & GetSafeString(TimesheetTableName) & "' where Date like '" & sdate & "' and Username like '" & suser & "' and Project like '" & sproject & "' and Description like '" & sdesc & "'"
+        myCommand.CommandText = "delete from '" & GetSafeString(TimesheetTableName) & "' where Date = '" & sdate & "' and Username = '" & suser & "' and Project = '" & sproject & "' and Description = '" & sdesc & "'"
 
         myCommand.ExecuteNonQuery()
 
@@ -335,17 +333,20 @@ Public Class StorageProvider
 
         Dim reader As SQLiteDataReader = command.ExecuteReader()
 
-        While (reader.Read())
+        Try
+            While (reader.Read())
 
-            Dim ptask As New PredefinedTask(reader(3).ToString(), reader(1).ToString(), reader(2).ToString(), reader(0).ToString())
+                Dim ptask As New PredefinedTask(reader(3).ToString(), reader(1).ToString(), reader(2).ToString(), reader(0).ToString())
 
-            ' Add throws if two predefined tasks share a Name.
-            complist.Add(reader(3).ToString(), ptask)
+                ' Add throws if two predefined tasks share a Name.
+                complist.Add(reader(3).ToString(), ptask)
 
 
-        End While
+            End While
 
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
 
 
         Return complist
@@ -458,9 +459,11 @@ Public Class StorageProvider
 
         Dim sdesc As String = GetSafeString(Task.Description)
 
-        ' Matches on Description only, so every task sharing that description gets the new
-        ' duration.
-        command.CommandText = "update Tasks set Duration='" & GetSafeString(Task.Duration) & "' where Description='" & sdesc & "'"
+        ' A task is its description, date, user and project together.
+        command.CommandText = "update Tasks set Duration='" & GetSafeString(Task.Duration) & "' where Description='" & sdesc & "' and Date=@date and Username=@user and ProjectID=@project"
+        command.Parameters.AddWithValue("@date", Task.TaskDate)
+        command.Parameters.AddWithValue("@user", Task.Username)
+        command.Parameters.AddWithValue("@project", GetProjectID(Task.AssignedProject.Name))
 
         command.ExecuteNonQuery()
 
@@ -478,22 +481,25 @@ Public Class StorageProvider
 
         Dim reader As SQLiteDataReader = command.ExecuteReader()
 
-        While (reader.Read())
+        Try
+            While (reader.Read())
 
 
-            '0 = Created
-            '1 = Name
-            '2 = Description
+                '0 = Created
+                '1 = Name
+                '2 = Description
 
-            Dim project As New Project(reader(1).ToString(), reader(2).ToString(), Me, reader(0).ToString())
+                Dim project As New Project(reader(1).ToString(), reader(2).ToString(), Me, reader(0).ToString())
 
-            ' Add throws if two projects share a Name.
-            list.Add(project.Name, project)
+                ' Add throws if two projects share a Name.
+                list.Add(project.Name, project)
 
 
-        End While
+            End While
 
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
 
 
         Return list
