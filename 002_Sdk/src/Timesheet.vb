@@ -230,7 +230,7 @@ Public Class Timesheet
         ''' <param name="Filename">The file to use for the export</param>
         ''' <param name="Projects">The projects to export into a custom report</param>
         Public Sub PreserveToAscii(ByVal Filename As String, ByVal Projects As IExportableProjectCollection)
-            Dim Writer As StreamWriter
+            Dim Writer As StreamWriter = Nothing
             Dim Total As OverviewBase
             Dim Project As Project
 
@@ -251,11 +251,12 @@ Public Class Timesheet
                 Total = New OverviewBase(Projects)
                 ' The leading NewLine leaves a blank line between the last task and the total.
                 Writer.WriteLine(ControlChars.NewLine & "Total: " & Total.Total)
-                Writer.Close()
 
             Catch Expt As System.IO.IOException
                 Dim MsgBox As New SquirrelMessageBox("Error exporting the timesheet", Expt.Message, SquirrelMessageBoxButtons.OK)
                 MsgBox.ToDisplay()
+            Finally
+                If Writer IsNot Nothing Then Writer.Close()
             End Try
         End Sub
 
@@ -265,7 +266,7 @@ Public Class Timesheet
         ''' <param name="Filename">The file to use for the export</param>
         ''' <param name="Projects">The projects to export into a custom report</param>
         Public Sub PreserveToHtml(ByVal Filename As String, ByVal Projects As IExportableProjectCollection)
-            Dim Writer As StreamWriter
+            Dim Writer As StreamWriter = Nothing
             Dim Creator As HtmlCreator
             Dim Total As OverviewBase
             Dim Project As IProject
@@ -313,6 +314,8 @@ Public Class Timesheet
             Catch Expt As System.Exception
                 Dim MsgBox As New SquirrelMessageBox("Error exporting the timesheet", Expt.Message, SquirrelMessageBoxButtons.OK)
                 MsgBox.ToDisplay()
+            Finally
+                If Writer IsNot Nothing Then Writer.Close()
             End Try
         End Sub
 
@@ -322,7 +325,7 @@ Public Class Timesheet
         ''' <param name="Filename">The file to use for the export</param>
         ''' <param name="Projects">The projects to export into a custom report</param>
         Public Sub PreserveToExcel(ByVal Filename As String, ByVal Projects As IExportableProjectCollection, ByVal chart As Image)
-            Dim Workbook As XLWorkbook
+            Dim Workbook As XLWorkbook = Nothing
             Dim Worksheet As ClosedXML.Excel.IXLWorksheet
             Dim Row As Integer
             Dim Projext As IProject
@@ -376,6 +379,8 @@ Public Class Timesheet
             Catch Expt As System.Exception
                 Dim MsgBox As New SquirrelMessageBox("Error exporting the timesheet", Expt.Message, SquirrelMessageBoxButtons.OK)
                 MsgBox.ToDisplay()
+            Finally
+                If Workbook IsNot Nothing Then Workbook.Dispose()
             End Try
         End Sub
 
