@@ -266,8 +266,8 @@ Public Class Timesheet
         ''' <param name="Filename">The file to use for the export</param>
         ''' <param name="Projects">The projects to export into a custom report</param>
         Public Sub PreserveToHtml(ByVal Filename As String, ByVal Projects As IExportableProjectCollection)
-            Dim Writer As StreamWriter = Nothing
-            Dim Creator As HtmlCreator
+            Dim Writer As StreamWriter
+            Dim Creator As HtmlCreator = Nothing
             Dim Total As OverviewBase
             Dim Project As IProject
 
@@ -308,14 +308,13 @@ Public Class Timesheet
                 Creator.AddTag("</center>")
                 Creator.AddTag("</body>")
                 Creator.AddTag("</html>")
-                ' This closes the StreamWriter, which flushes the buffered HTML to the file.
-                Creator.Close()
 
             Catch Expt As System.Exception
                 Dim MsgBox As New SquirrelMessageBox("Error exporting the timesheet", Expt.Message, SquirrelMessageBoxButtons.OK)
                 MsgBox.ToDisplay()
             Finally
-                If Writer IsNot Nothing Then Writer.Close()
+                ' This closes the StreamWriter, which flushes the buffered HTML to the file.
+                If Creator IsNot Nothing Then Creator.Close()
             End Try
         End Sub
 
