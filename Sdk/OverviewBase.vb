@@ -9,10 +9,8 @@ Public Class OverviewBase
         Get
             ' Minutes split into days, hours and minutes; 1570 minutes shows as 1 day(s), 2 hours
             ' and 10 minutes.
-            Dim TimeSpan As TimeSpan = TimeSpan.FromMinutes(pTotal)
-            Dim output As String
-            output = TimeSpan.Duration.ToString("%d") & " day(s), " & TimeSpan.Duration.ToString("%h") & " hours and " & TimeSpan.Duration.ToString("%m") & " minutes."
-            Return output
+            Dim TotalTime As TimeSpan = TimeSpan.FromMinutes(pTotal)
+            Return TotalTime.Duration.ToString("%d") & " day(s), " & TotalTime.Duration.ToString("%h") & " hours and " & TotalTime.Duration.ToString("%m") & " minutes."
         End Get
     End Property
     ''' <summary>

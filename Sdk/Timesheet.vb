@@ -152,17 +152,16 @@ Public Class Timesheet
     ''' <param name="chart">Chart passed to the Excel export</param>
     Private Sub PreserveToFile(ByVal Projects As IExportableProjectCollection, ByVal FileFilter As ExportFilefilter, Optional ByVal chart As Image = Nothing)
         Dim Dialog As New SaveFileDialog
-        Dim Filter As String = FileFilter.Filter
 
         ' The name has no extension. SaveFileDialog appends the extension of the selected filter
         ' by default.
         Dialog.FileName = DateTime.Now.ToString("yyyy-MM-dd")
         Dialog.Title = "Save As"
-        Dialog.Filter = Filter
+        Dialog.Filter = FileFilter.Filter
 
         ' Cancelling the dialog writes nothing and shows no message.
         If Dialog.ShowDialog = DialogResult.OK Then
-            Dim Preserver As New Timesheet.TimesheetPreserver(Me)
+            Dim Preserver As New TimesheetPreserver(Me)
 
             ' An export type with no case here writes no file.
             Select Case FileFilter.ExportType
@@ -325,9 +324,9 @@ Public Class Timesheet
         ''' <param name="Projects">The projects to export into a custom report</param>
         Public Sub PreserveToExcel(ByVal Filename As String, ByVal Projects As IExportableProjectCollection, ByVal chart As Image)
             Dim Workbook As XLWorkbook = Nothing
-            Dim Worksheet As ClosedXML.Excel.IXLWorksheet
+            Dim Worksheet As IXLWorksheet
             Dim Row As Integer
-            Dim Projext As IProject
+            Dim Project As IProject
             Dim Total As OverviewBase
 
             Try
@@ -352,12 +351,12 @@ Public Class Timesheet
                 Worksheet.Cell("D1").Value = "Duration"
                 Worksheet.Cell("E1").Value = "Task description"
 
-                For Each Projext In Projects.AvailableProjects
-                    Worksheet.Cell("A" & Row.ToString()).Value = Projext.CurrentTask.TaskDate
-                    Worksheet.Cell("B" & Row.ToString()).Value = Projext.CurrentTask.Username
-                    Worksheet.Cell("C" & Row.ToString()).Value = Projext.Name
-                    Worksheet.Cell("D" & Row.ToString()).Value = Projext.CurrentTask.Duration
-                    Worksheet.Cell("E" & Row.ToString()).Value = Projext.CurrentTask.Description
+                For Each Project In Projects.AvailableProjects
+                    Worksheet.Cell("A" & Row.ToString()).Value = Project.CurrentTask.TaskDate
+                    Worksheet.Cell("B" & Row.ToString()).Value = Project.CurrentTask.Username
+                    Worksheet.Cell("C" & Row.ToString()).Value = Project.Name
+                    Worksheet.Cell("D" & Row.ToString()).Value = Project.CurrentTask.Duration
+                    Worksheet.Cell("E" & Row.ToString()).Value = Project.CurrentTask.Description
 
                     Row = Row + 1
                 Next
