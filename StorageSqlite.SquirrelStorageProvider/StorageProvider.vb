@@ -142,7 +142,7 @@ Public Class StorageProvider
     End Function
 
 
-    Private Function IfTodoListsTable() As Boolean
+    Private Function DoesTodoListsTableExist() As Boolean
 
         Dim commandTableExists As SQLiteCommand = pConnection.CreateCommand()
         commandTableExists.CommandText = "SELECT name FROM sqlite_master WHERE name='TodoLists'"
@@ -172,7 +172,7 @@ Public Class StorageProvider
     Private Function LoadTodoListForTimesheet(ByVal TimesheetObject As Interfaces.ITimesheet) As String
 
 
-        If IfTodoListsTable() = True Then
+        If DoesTodoListsTableExist() = True Then
 
 
             Dim TimesheetName As String = TimesheetObject.Name
@@ -410,7 +410,7 @@ Public Class StorageProvider
         'And if it fails down the line then the exception is caught
         'Anyway.
 
-        DoesTableExist("TodoLists")
+        EnsureTableExists("TodoLists")
 
         If Not TimesheetObject.TodoList Is Nothing Then
 
@@ -428,10 +428,10 @@ Public Class StorageProvider
     End Sub
 
 
-    Private Sub DoesTableExist(TableName As String)
+    Private Sub EnsureTableExists(TableName As String)
 
         Dim command As SQLiteCommand = pConnection.CreateCommand()
-        Dim commandTableExists As SQLiteCommand
+        Dim commandCreateTable As SQLiteCommand
 
         command.CommandText = "SELECT name FROM sqlite_master WHERE name='" & GetSafeString(TableName) & "'"
 
@@ -440,12 +440,12 @@ Public Class StorageProvider
         If reader.HasRows = False Then
 
             'The table does not exists, so create it.
-            commandTableExists = pConnection.CreateCommand()
+            commandCreateTable = pConnection.CreateCommand()
 
 
-            commandTableExists.CommandText = "create table TodoLists(Id INTEGER PRIMARY KEY,TimesheetName TEXT,Data TEXT)"
+            commandCreateTable.CommandText = "create table TodoLists(Id INTEGER PRIMARY KEY,TimesheetName TEXT,Data TEXT)"
 
-            commandTableExists.ExecuteNonQuery()
+            commandCreateTable.ExecuteNonQuery()
 
         End If
 
@@ -539,7 +539,7 @@ Public Class StorageProvider
     End Function
 
     ''' <summary>
-    ''' [05/10/2012] GetSafeString() ''' Escapes a string from sqlite control chars
+    ''' [05/10/2012] GetSafeString() Escapes a string from sqlite control chars
     ''' by prepending them with apostrophes.
     ''' Escaping is necessary especially when using user input for insertion to
     ''' database.
@@ -548,20 +548,18 @@ Public Class StorageProvider
     ''' <returns>String (modified or unmodified) </returns>
     Private Function GetSafeString(ByVal UnsafeString As String) As String
 
-        Dim PossiblyUnsafeString As String
-        PossiblyUnsafeString = UnsafeString
         ' Nothing becomes an empty string, so callers never receive Nothing.
-        If PossiblyUnsafeString Is Nothing Then
+        If UnsafeString Is Nothing Then
             Return String.Empty
         End If
-        Dim PossiblySafeString As String = String.Empty '[Empty] string
+        Dim PossiblySafeString As String = String.Empty
         ' Doubles each apostrophe so the value stays inside its quoted literal, e.g. O'Brien
         ' becomes O''Brien. No other character is changed.
-        If PossiblyUnsafeString.Contains("'") Then
-            PossiblySafeString = PossiblyUnsafeString.Replace("'", "''")
+        If UnsafeString.Contains("'") Then
+            PossiblySafeString = UnsafeString.Replace("'", "''")
         Else
 
-            PossiblySafeString = PossiblyUnsafeString
+            PossiblySafeString = UnsafeString
         End If
         Return PossiblySafeString
     End Function
